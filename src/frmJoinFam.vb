@@ -85,7 +85,7 @@ Public Class frmJoinFam
         Base.GetProjectDirs(ProjectAppDir, ProjectLngDir)
 
         ' "C:\Prog\JoinFam.exe" becomes "C:\Prog".
-        sAppDir = sAppDir.Substring(0, sAppDir.LastIndexOf("\"c))
+        sAppDir = Path.GetDirectoryName(sAppDir)
 
         Dim asCommandLineArgs() As String = Base.GetCommandLineArgs()
         For i As Integer = 0 To asCommandLineArgs.Length - 1
@@ -291,6 +291,7 @@ Public Class frmJoinFam
                     ReadWriteGedData(sGedFiNaN)
                 Else
                     WriteTss("! keine Personen mit 2 FAMC gefunden")
+                    oFiLog.Close()
                 End If
             End If
         End If
@@ -498,7 +499,8 @@ Public Class frmJoinFam
     End Sub
     ''' <summary>
     ''' Reads the original into the INDI and FAM lists and collects persons with two FAMC lines; the
-    ''' log opened here stays open through JoinFamData and is closed at the end of ReadWriteGedData.
+    ''' log opened here stays open through JoinFamData and is closed at the end of ReadWriteGedData,
+    ''' or in CmdStart_Click when no candidate was found.
     ''' </summary>
     Private Sub ReadGedDataInitial()
 
@@ -512,6 +514,7 @@ Public Class frmJoinFam
 
         ReadHeaderData()
         If boGedErr Then
+            boGedOk = False
             Return
         End If
 
