@@ -108,7 +108,7 @@ Public Class OFB_Base
         If b.Length >= 3 AndAlso b(0) = &HEF AndAlso b(1) = &HBB AndAlso b(2) = &HBF Then Return True
         If Array.TrueForAll(b, Function(x) x < &H80) Then Return False
         Try
-            Dim s As String = New UTF8Encoding(False, True).GetString(b)
+            Call New UTF8Encoding(False, True).GetString(b)
             Return True
         Catch ex As DecoderFallbackException
             Return False
@@ -122,8 +122,8 @@ Public Class OFB_Base
         sTxt = ""
         sCharSet = ""
         Using oFiR As New StreamReader(sFiNa, Encoding.Default)
+            oFiR.ReadLine()
             Dim sLine As String = oFiR.ReadLine
-            sLine = oFiR.ReadLine
             While Not IsNothing(sLine) AndAlso Not sLine.TrimStart.StartsWith("0")
                 If sLine.TrimStart.StartsWith("1 CHAR ") Then
                     sTxt = sLine.TrimStart.Substring(7).Trim
