@@ -256,9 +256,10 @@ Public Class frmJoinFam
         End If
     End Sub
     Private Sub GedFileInit()
-        ' The whole path is lowercased, e.g. "D:\Data\Ahnen.GED" gives "d:\data\ahnen_jf.ged"; the
-        ' log name follows the same rule with "_jf.log".
-        sGedFiNaN = sGedFiNaO.ToLower.Replace(".ged", "_jf.ged")
+        ' The whole path is lowercased and the extension of the file name replaced, e.g.
+        ' "D:\Data\Ahnen.GED" gives "d:\data\ahnen_jf.ged"; the log name follows the same rule with
+        ' "_jf.log".
+        sGedFiNaN = Path.ChangeExtension(sGedFiNaO.ToLower, Nothing) & "_jf.ged"
         lblGedNeuFile.Text = sGedFiNaN
         cmdStart.Enabled = True
         cmdStart.Enabled = Base.CheckOutFolder_Ok(sGedFiNaO, sAppDir, "In das Verzeichnis ""%1"" kann das Programm nicht schreiben." & vbNewLine &
@@ -281,7 +282,9 @@ Public Class frmJoinFam
 
     Private Sub CmdStart_Click(sender As Object, e As EventArgs) Handles cmdStart.Click
 
-        ' boGedOk is set here because ReadGedDataInitial only clears it.
+        ' boGedOk is set here because ReadGedDataInitial only clears it; Start stays off while
+        ' DoEvents in the reading loop handles pending clicks.
+        cmdStart.Enabled = False
         If IsGedThere() Then
             boGedOk = True
             ReadGedDataInitial()
@@ -295,6 +298,7 @@ Public Class frmJoinFam
                 End If
             End If
         End If
+        cmdStart.Enabled = True
     End Sub
     Private Sub JoinFamData()
 
@@ -542,7 +546,7 @@ Public Class frmJoinFam
         For j As Integer = 0 To 3
             iAnzHWC(j) = 0
         Next
-        sFiLog = sGedFiNaO.ToLower.Replace(".ged", "_jf.log")
+        sFiLog = Path.ChangeExtension(sGedFiNaO.ToLower, Nothing) & "_jf.log"
         If File.Exists(sFiLog) Then File.Delete(sFiLog)
         oFiLog = New StreamWriter(sFiLog, False, System.Text.Encoding.UTF8)
         oFiLog.WriteLine(Base.InsDat("Erstellt am %1", Now(), "", "", ""))
@@ -706,8 +710,8 @@ Public Class frmJoinFam
         aIndiZei.Add(iCntGedO - iBuff)
         aIndiId.Add(sBuff(0).Substring(0, sBuff(0).LastIndexOf(" INDI")).Substring(2))
 
-        ' Four or more FAMC lines share slot 4.
-        iAnzFamc(Math.Min(4, iCntFamc)) += 1
+        ' Three or more FAMC lines share slot 3.
+        iAnzFamc(Math.Min(3, iCntFamc)) += 1
 
         ' Only persons with exactly two FAMC lines are candidates; the arrays grow in steps of
         ' 200.

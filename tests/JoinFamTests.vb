@@ -82,6 +82,14 @@ Public Class JoinFamTests
         Choose(f, Ged("Ahnen.GED", "0 HEAD|0 TRLR"))
         Assert.Equal(Path.Combine(sDir, "ahnen_jf.ged"), Mbr(f, "lblGedNeuFile").Text)
         Assert.True(Mbr(f, "cmdStart").Enabled)
+        ' A name without ".ged" in a folder named "*.ged" keeps the folder, and Start keeps the original.
+        Directory.CreateDirectory(Path.Combine(sDir, "alt.ged"))
+        Dim sGed As String = Ged(Path.Combine("alt.ged", "ahnen"), "0 HEAD|1 CHAR UTF-8|0 TRLR")
+        Choose(f, sGed)
+        Assert.Equal(Path.Combine(sDir, "alt.ged", "ahnen_jf.ged"), Mbr(f, "lblGedNeuFile").Text)
+        Run(f, "CmdStart_Click")
+        Assert.Equal("0 HEAD|1 CHAR UTF-8|0 TRLR|", File.ReadAllText(sGed).Replace(vbCrLf, "|"))
+        Assert.True(File.Exists(Path.Combine(sDir, "alt.ged", "ahnen_jf.log")))
     End Sub
 
     <Fact>
