@@ -283,7 +283,7 @@ Public Class frmJoinFam
     Private Sub CmdStart_Click(sender As Object, e As EventArgs) Handles cmdStart.Click
 
         ' boGedOk is set here because ReadGedDataInitial only clears it; Start stays off while
-        ' DoEvents in the reading loop handles pending clicks.
+        ' DoEvents in reading and writing handles pending clicks.
         cmdStart.Enabled = False
         If IsGedThere() Then
             boGedOk = True
