@@ -313,9 +313,6 @@ Public Class frmJoinFam
         Dim alId As New ArrayList
         Dim aiRec As New ArrayList
         Dim aiTfam As New ArrayList
-        alId.Clear()
-        aiRec.Clear()
-        aiTfam.Clear()
 
         For ii = 0 To iFamc2 - 1
             ' Reset per person because the error branches below fill this class field.
@@ -355,7 +352,7 @@ Public Class frmJoinFam
                     iRecTFam = alId.IndexOf(sFamNew)
                     ' This couple was merged for an earlier child, so this child joins that family
                     ' and both of its one-parent families lose it.
-                    If alId.IndexOf(sFamNew) > -1 Then
+                    If iRecTFam > -1 Then
                         iRecF = aiRec(iRecTFam)
                         aFamDat(iRecF) = aFamDat(iRecF).ToString & "¤1 CHIL " & aIndiId(bFamc2(ii))
                         sText = aFamDat(iFlgF(iRec1)).ToString
@@ -410,7 +407,7 @@ Public Class frmJoinFam
                                 ' A family whose count drops below 1 is blanked in every parallel
                                 ' list; blank aFamId entries no longer match IndexOf and blank
                                 ' aFamDat entries are skipped on output.
-                                aChilCnt(iFlgF(jj)) = CDbl(aChilCnt(iFlgF(jj)).ToString) - 1
+                                aChilCnt(iFlgF(jj)) = aChilCnt(iFlgF(jj)) - 1
                                 If aChilCnt(iFlgF(jj)) < 1 Then
                                     aHW1IdI(iFlgF(jj)) = "###"
                                     aHW1(iFlgF(jj)) = "#"
@@ -464,7 +461,7 @@ Public Class frmJoinFam
                                 MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                         End If
                         If sTxt = "" Then
-                            aChilCnt(iFlgF(iRec1)) = CDbl(aChilCnt(iFlgF(iRec1)).ToString) - 1
+                            aChilCnt(iFlgF(iRec1)) = aChilCnt(iFlgF(iRec1)) - 1
                             If aChilCnt(iFlgF(iRec1)) < 1 Then
                                 aHW1IdI(iFlgF(iRec1)) = "###"
                                 aHW1(iFlgF(iRec1)) = "#"
@@ -684,7 +681,6 @@ Public Class frmJoinFam
         Dim ii As Integer
         Dim aFamc As New ArrayList
         Dim iCntFamc As Integer = 0
-        aFamc.Clear()
 
         For ii = 0 To iBuff - 1
             If sBuff(ii).StartsWith("1 FAMC") Then
@@ -698,8 +694,8 @@ Public Class frmJoinFam
         sBuffI = ""
         ' The name is looked for only in the first five lines after the header.
         For ii = 1 To Math.Min(5, iBuff - 1)
-            If sBuff(ii).ToString.StartsWith("1 NAME ") Then
-                sBuffI = "  [" & sBuff(ii).ToString.Substring(7) & "]"
+            If sBuff(ii).StartsWith("1 NAME ") Then
+                sBuffI = "  [" & sBuff(ii).Substring(7) & "]"
                 Exit For
             End If
         Next
