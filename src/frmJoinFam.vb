@@ -69,11 +69,11 @@ Public Class frmJoinFam
     Dim iAnzFamc(4) As Integer
 
     ''' <summary>
-    ''' Column n holds the two FAMC ids of the nth candidate; bFamc2(n) is that person's index into
-    ''' aIndiDat.
+    ''' Column n holds the two FAMC ids of the nth candidate; iFamc2Indi(n) is that person's index
+    ''' into aIndiDat.
     ''' </summary>
     Dim sFamc2(1, 0) As String
-    Dim bFamc2(0) As Integer
+    Dim iFamc2Indi(0) As Integer
     Dim iFamc2 As Integer
     Dim iFamc2Max As Integer
 
@@ -354,16 +354,16 @@ Public Class frmJoinFam
                     ' and both of its one-parent families lose it.
                     If iRecTFam > -1 Then
                         iRecF = aiRec(iRecTFam)
-                        aFamDat(iRecF) = aFamDat(iRecF).ToString & "¤1 CHIL " & aIndiId(bFamc2(ii))
+                        aFamDat(iRecF) = aFamDat(iRecF).ToString & "¤1 CHIL " & aIndiId(iFamc2Indi(ii))
                         sText = aFamDat(iFlgF(iRec1)).ToString
                         ' The pattern carries the leading separator, so removal leaves no empty
                         ' segment; ids end in "@", so "@I5@" cannot match inside "@I52@".
-                        aFamDat(iFlgF(iRec1)) = sText.Replace("¤1 CHIL " & aIndiId(bFamc2(ii)), "")
+                        aFamDat(iFlgF(iRec1)) = sText.Replace("¤1 CHIL " & aIndiId(iFamc2Indi(ii)), "")
                         sText = aFamDat(iFlgF(iRec0)).ToString
-                        aFamDat(iFlgF(iRec0)) = sText.Replace("¤1 CHIL " & aIndiId(bFamc2(ii)), "")
+                        aFamDat(iFlgF(iRec0)) = sText.Replace("¤1 CHIL " & aIndiId(iFamc2Indi(ii)), "")
 
                         ' With duplicate INDI ids this finds the first record with the id.
-                        iRec = aIndiId.IndexOf(aIndiId(bFamc2(ii)))
+                        iRec = aIndiId.IndexOf(aIndiId(iFamc2Indi(ii)))
                         If iRec > -1 Then
                             ' The merged family's id comes from its header segment, e.g. "0 @F1@
                             ' FAM" gives "@F1@".
@@ -372,7 +372,7 @@ Public Class frmJoinFam
                             aIndiDat(iRec) = aIndiDat(iRec).ToString.Replace("¤1 FAMC " & sFamc2(iRec1, ii), "")
                         Else
                             sTxt = "Fehler beim Ändern 1. + streichen 2. FAMC Zeile in INDIchil:" & vbNewLine &
-                                 "Suchen von INDI " & aIndiId(bFamc2(ii)) & " für 1 FAMC " & sFamc2(iRec1, ii)
+                                 "Suchen von INDI " & aIndiId(iFamc2Indi(ii)) & " für 1 FAMC " & sFamc2(iRec1, ii)
                             MessageBox.Show(sTxt, "Info",
                                      MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                         End If
@@ -416,7 +416,7 @@ Public Class frmJoinFam
                                 End If
                             Next
                             iCntV += 1
-                            oFiLog.WriteLine(iCntV & ": INDI " & aIndiId(bFamc2(ii)) & " in die FAM " & sId & " (wie #" & aiTfam(iRecTFam) & ") aufgenommen.")
+                            oFiLog.WriteLine(iCntV & ": INDI " & aIndiId(iFamc2Indi(ii)) & " in die FAM " & sId & " (wie #" & aiTfam(iRecTFam) & ") aufgenommen.")
                         End If
                     Else
                         alId.Add(sFamNew)
@@ -427,13 +427,13 @@ Public Class frmJoinFam
                         ' becomes "0 @F1@ FAM¤1 WIFE @I2@¤1 HUSB @I1@...".
                         aFamDat(iFlgF(iRec0)) = sText.Insert(sText.IndexOf("¤"), sHW1 & aHW1IdI(iFlgF(iRec1)))
                         sText = aFamDat(iFlgF(iRec1)).ToString
-                        aFamDat(iFlgF(iRec1)) = sText.Replace("¤1 CHIL " & aIndiId(bFamc2(ii)), "")
-                        iRec = aIndiId.IndexOf(aIndiId(bFamc2(ii)))
+                        aFamDat(iFlgF(iRec1)) = sText.Replace("¤1 CHIL " & aIndiId(iFamc2Indi(ii)), "")
+                        iRec = aIndiId.IndexOf(aIndiId(iFamc2Indi(ii)))
                         If iRec > -1 Then
                             aIndiDat(iRec) = aIndiDat(iRec).ToString.Replace("¤1 FAMC " & sFamc2(iRec1, ii), "")
                         Else
                             sTxt = "Fehler beim Streichen FAMC Zeile:" & vbNewLine &
-                                   "Suchen von INDI " & aIndiId(bFamc2(ii)) & " für 1 FAMC " & sFamc2(iRec1, ii)
+                                   "Suchen von INDI " & aIndiId(iFamc2Indi(ii)) & " für 1 FAMC " & sFamc2(iRec1, ii)
                             MessageBox.Show(sTxt, "Info",
                                      MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                         End If
@@ -469,16 +469,16 @@ Public Class frmJoinFam
                                 aFamId(iFlgF(iRec1)) = ""
                             End If
                             iCntV += 1
-                            oFiLog.WriteLine(iCntV & ": für INDI " & aIndiId(bFamc2(ii)) & " die FAMC " & sFamc2(iRec0, ii) & " + " & sFamc2(iRec1, ii) & " verarbeitet.")
+                            oFiLog.WriteLine(iCntV & ": für INDI " & aIndiId(iFamc2Indi(ii)) & " die FAMC " & sFamc2(iRec0, ii) & " + " & sFamc2(iRec1, ii) & " verarbeitet.")
                         End If
                     End If
                 ElseIf aChilCnt(iFlgF(0)) > 1 AndAlso aChilCnt(iFlgF(1)) > 1 Then
-                    sTxt = "Fehler bei " & aIndiId(bFamc2(ii)) & vbNewLine &
+                    sTxt = "Fehler bei " & aIndiId(iFamc2Indi(ii)) & vbNewLine &
                            "beide FAM mit >1 verbliebene Kinder"
                     MessageBox.Show(sTxt, "Info",
                                     MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Else
-                    sTxt = "Fehler bei " & aIndiId(bFamc2(ii)) & vbNewLine &
+                    sTxt = "Fehler bei " & aIndiId(iFamc2Indi(ii)) & vbNewLine &
                            "min 1 der FAM ohne verbliebene Kinder"
                     MessageBox.Show(sTxt, "Info",
                                     MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -486,10 +486,10 @@ Public Class frmJoinFam
             Else
                 ' Reached when a FAMC does not name a one-parent family accepted by GetFamRec;
                 ' only the failing ids are listed.
-                oFiLog.WriteLine("Zei " & aIndiZei(bFamc2(ii)) & ": ### Für " &
-                                 aIndiId(bFamc2(ii)) & " FAMC " &
+                oFiLog.WriteLine("Zei " & aIndiZei(iFamc2Indi(ii)) & ": ### Für " &
+                                 aIndiId(iFamc2Indi(ii)) & " FAMC " &
                                  IIf(iFlgF(0) < 0, sFamc2(0, ii), "") & " " &
-                                 IIf(iFlgF(1) < 0, sFamc2(1, ii), "") & " ungültig ###." & aIndiName(bFamc2(ii)))
+                                 IIf(iFlgF(1) < 0, sFamc2(1, ii), "") & " ungültig ###." & aIndiName(iFamc2Indi(ii)))
             End If
         Next
 
@@ -535,7 +535,7 @@ Public Class frmJoinFam
         iFamc2 = 0
         iFamc2Max = 200
         ReDim sFamc2(1, iFamc2Max)
-        ReDim bFamc2(iFamc2Max)
+        ReDim iFamc2Indi(iFamc2Max)
 
         For j As Integer = 0 To 4
             iAnzFamc(j) = 0
@@ -617,7 +617,7 @@ Public Class frmJoinFam
 
         ' Trims to the entries used, keeping one slot when no candidate was found.
         ReDim Preserve sFamc2(1, System.Math.Max(0, iFamc2 - 1))
-        ReDim Preserve bFamc2(System.Math.Max(0, iFamc2 - 1))
+        ReDim Preserve iFamc2Indi(System.Math.Max(0, iFamc2 - 1))
 
         oFiLog.WriteLine(Now() & ": Abschluss lesen der ged-Datei - INDI + FAM")
         oFiLog.WriteLine("Anzahl der INDI Datensätze: " & aIndiDat.Count)
@@ -715,9 +715,9 @@ Public Class frmJoinFam
             If iFamc2 >= iFamc2Max Then
                 iFamc2Max += 200
                 ReDim Preserve sFamc2(1, iFamc2Max)
-                ReDim Preserve bFamc2(iFamc2Max)
+                ReDim Preserve iFamc2Indi(iFamc2Max)
             End If
-            bFamc2(iFamc2) = aIndiDat.Count - 1
+            iFamc2Indi(iFamc2) = aIndiDat.Count - 1
             sFamc2(0, iFamc2) = aFamc(0)
             sFamc2(1, iFamc2) = aFamc(1)
             iFamc2 += 1
@@ -791,7 +791,7 @@ Public Class frmJoinFam
     Private Sub ReadWriteGedData(sFiNaOut As String)
         Dim sTxt As String
         Dim c As Char
-        Dim bFlg As Boolean = True
+        Dim boIndiFamToWrite As Boolean = True
 
         If boUtf8RW Then
             oFiR = New StreamReader(sGedFiNaO, System.Text.Encoding.UTF8)
@@ -828,15 +828,15 @@ Public Class frmJoinFam
                     ' the block.
                     If sTxt Like "0 @*@ INDI*" Then
                         c = "I"
-                        If bFlg Then
+                        If boIndiFamToWrite Then
                             WriteIndiFam()
-                            bFlg = False
+                            boIndiFamToWrite = False
                         End If
                     ElseIf sTxt Like "0 @*@ FAM*" Then
                         c = "F"
-                        If bFlg Then
+                        If boIndiFamToWrite Then
                             WriteIndiFam()
-                            bFlg = False
+                            boIndiFamToWrite = False
                         End If
                     Else
                         c = "X"
